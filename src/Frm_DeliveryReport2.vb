@@ -441,7 +441,7 @@ Public Class Frm_DeliveryReport2
         Try
             '設定連結資料庫所需的 Connection String
             Dim strBuilder = New System.Data.SqlClient.SqlConnectionStringBuilder()
-            strBuilder.DataSource = "dbserver.example\SQLEXPRESS"
+            strBuilder.DataSource = LabPrint.SqlServerName
             strBuilder.IntegratedSecurity = False
             strBuilder.ConnectTimeout = 60
             strBuilder.UserID = "YOUR_DB_USER"
