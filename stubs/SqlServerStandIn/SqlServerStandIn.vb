@@ -38,20 +38,23 @@ Public Module SqlServerStandIn
 
     Private Sub Serve(ByVal Client As TcpClient, ByVal Odbc As String)
         Using Stream = Client.GetStream(), Database As New OdbcConnection(Odbc)
-            Do
-                Dim Type As Byte
-                Dim Message = ReadMessage(Stream, Type)
-                If Message Is Nothing Then Exit Do
-                Select Case Type
-                    Case &H12 : Send(Stream, PreloginAnswer())
-                    Case &H10
-                        Database.Open()
-                        Send(Stream, LoginAnswer())
-                    Case &H1
-                        Dim HeadersLength = BitConverter.ToInt32(Message, 0)
-                        Send(Stream, RunBatch(Database, Encoding.Unicode.GetString(Message, HeadersLength, Message.Length - HeadersLength)))
-                End Select
-            Loop
+            Try
+                Do
+                    Dim Type As Byte
+                    Dim Message = ReadMessage(Stream, Type)
+                    If Message Is Nothing Then Exit Do
+                    Select Case Type
+                        Case &H12 : Send(Stream, PreloginAnswer())
+                        Case &H10
+                            Database.Open()
+                            Send(Stream, LoginAnswer())
+                        Case &H1
+                            Dim HeadersLength = BitConverter.ToInt32(Message, 0)
+                            Send(Stream, RunBatch(Database, Encoding.Unicode.GetString(Message, HeadersLength, Message.Length - HeadersLength)))
+                    End Select
+                Loop
+            Catch ex As IOException    '用戶端中斷連線
+            End Try
         End Using
     End Sub
 

@@ -9,6 +9,7 @@ Public Class Shown
     Public Texts As New Dictionary(Of String, String)            '檢視器顯示的文字物件
     Public Rows As New List(Of Dictionary(Of String, String))    '檢視器表格的每一列
     Public Messages As New List(Of String)                       '工作顯示的訊息框
+    Public Captions As New List(Of String)                       '訊息框的標題
 
     Public Function Column(ByVal Name As String) As String()
         Return Rows.Select(Function(r) r(Name)).ToArray()
@@ -19,6 +20,8 @@ Public Module Fixture
     Public ReadOnly Odbc As String = If(Environment.GetEnvironmentVariable("LABREPORT2_ODBC"),
         "Driver={PostgreSQL Unicode};Server=127.0.0.1;Port=5432;Database=labreport2;Uid=labreport2;Pwd=labreport2;")
 
+    Private ReadOnly StandIn As New Lazy(Of Integer)(Function() Global.SqlServerStandIn.SqlServerStandIn.Start(0, Odbc))
+
     '設定 LabPrint 並清空所有資料表, 再執行 Sqls 寫入測試資料
     Public Sub Given(ByVal ParamArray Sqls() As String)
         LabPrint.SqlVerFlag = True
@@ -26,6 +29,7 @@ Public Module Fixture
         LabPrint.CompanyName1 = "測試工業"
         LabPrint.CompanyAddres = "台北市測試路1號"
         LabPrint.CompanyTel = "02-1234"
+        LabPrint.SqlServerName = "127.0.0.1," & StandIn.Value
         Using Conn As New OdbcConnection(Odbc)
             Conn.Open()
             Dim Tables As New List(Of String)
@@ -53,6 +57,7 @@ Public Module Fixture
                     Else
                         Dim Text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                         Result.Messages.Add(CStr(Text?.GetValue(f)))
+                        Result.Captions.Add(f.Text)
                     End If
                     f.Close()
                 Next
@@ -74,7 +79,7 @@ Public Module Fixture
             If Grid IsNot Nothing Then
                 For Each Row As DataGridViewRow In Grid.Rows
                     Result.Rows.Add(Grid.Columns.Cast(Of DataGridViewColumn)().ToDictionary(
-                        Function(c) c.DataPropertyName, Function(c) Convert.ToString(Row.Cells(c.Index).Value)))
+                        Function(c) c.DataPropertyName, Function(c) Convert.ToString(Row.Cells(c.Index).Value), StringComparer.OrdinalIgnoreCase))
                 Next
             End If
             Read(Child, Result)
