@@ -214,10 +214,8 @@ Public Module SqlServerStandIn
 
         Public Sub Value(ByVal Type As Type, ByVal Scale As Integer, ByVal Item As Object)
             Dim IsNull = Item Is Nothing OrElse IsDBNull(Item)
-            Select Case Type
-                Case GetType(Short), GetType(Integer), GetType(Long), GetType(Single), GetType(Double), GetType(Boolean), GetType(Decimal), GetType(DateTime)
-                    If IsNull Then [Byte](0) : Return
-            End Select
+            Dim IsText = Not {GetType(Short), GetType(Integer), GetType(Long), GetType(Single), GetType(Double), GetType(Boolean), GetType(Decimal), GetType(DateTime)}.Contains(Type)
+            If IsNull AndAlso Not IsText Then [Byte](0) : Return
             Select Case Type
                 Case GetType(Short) : [Byte](2) : Bytes(BitConverter.GetBytes(CShort(Item)))
                 Case GetType(Integer) : [Byte](4) : Bytes(BitConverter.GetBytes(CInt(Item)))
