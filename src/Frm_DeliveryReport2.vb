@@ -859,7 +859,7 @@ Public Class Frm_DeliveryReport2
             " Where " & SerachCondition2 & _
               SerachCondition1 & _
               SerachCondition3 & _
-            " (StockSurplusQuantity > 0 And StockSurplusQuantity Is Not Null) " & _
+            " (StockSurplusQuantity Is Not Null) " & _
             SortCondition
 
         End If
@@ -1396,7 +1396,7 @@ Public Class Frm_DeliveryReport2
           " Where " & SerachCondition & _
             SerachCondition1 & _
             SerachCondition3 & _
-          " (MaterialRemainingSum > 0 And MaterialRemainingSum Is Not Null) " & SortCondition
+          " (MaterialRemainingSum Is Not Null) " & SortCondition
         End If
         Try
             '1 資料庫連結字串。亦可參考其他資料庫連結字串(Connection String)範例。

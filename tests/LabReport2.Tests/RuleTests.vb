@@ -45,13 +45,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub FunctionA_0_ignores_the_filters_and_only_stock_on_hand_is_shown()
-        Given(產品)
+    Public Sub FunctionA_0_ignores_the_filters_and_only_IncZo_True_lists_zero_stock()
+        Given(產品, 物料)
         Dim s = Run(Sub(f) f.列印產品庫存餘額表("客戶A", "P01", "P01", "品號", False, 0))
         Assert.Equal({"P01", "P02", "P04"}, s.Column("ProductNo"))
         Assert.Equal("查詢全部客戶", s.Texts("FindText"))
-        s = Run(Sub(f) f.列印產品庫存餘額表("客戶A", "", "", "品號", True, 1))
-        Assert.Equal({"P02", "P04"}, s.Column("ProductNo"))
+        Assert.Equal({"P02", "P03", "P04"}, Run(Sub(f) f.列印產品庫存餘額表("客戶A", "", "", "品號", True, 1)).Column("ProductNo"))
+        Assert.Equal({"P02", "P04"}, Run(Sub(f) f.列印產品庫存餘額表("客戶A", "", "", "品號", False, 1)).Column("ProductNo"))
+        Assert.Equal({"B01", "B02", "B04"}, Run(Sub(f) f.列印物料庫存餘額表("廠商A", "", "", "物料代號", True, 1)).Column("MaterialNo"))
+        Assert.Equal({"B01", "B02"}, Run(Sub(f) f.列印物料庫存餘額表("廠商A", "", "", "物料代號", False, 1)).Column("MaterialNo"))
     End Sub
 
     <Fact>
