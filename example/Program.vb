@@ -12,6 +12,7 @@ Module Program
         LabPrint.CompanyName1 = Settings("CompanyName1")
         LabPrint.CompanyAddres = Settings("CompanyAddres")
         LabPrint.CompanyTel = Settings("CompanyTel")
+        LabPrint.CompanyFax = Settings("CompanyFax")
 
         Dim a = args
         Dim Report As New Frm_DeliveryReport2

@@ -1071,7 +1071,7 @@ Public Class Frm_DeliveryReport2
                     txt = myRReport.ReportDefinition.ReportObjects("TelLab")
                     txt.Text = "Tel:" & CompanyTel
                     txt = myRReport.ReportDefinition.ReportObjects("FaxLab")
-                    txt.Text = "Fax: " & CompanyTel
+                    txt.Text = "Fax: " & CompanyFax
 
                     myRReport.SetDataSource(myDataTable)
 
@@ -1117,7 +1117,7 @@ Public Class Frm_DeliveryReport2
                     Loop
 
                     Dim myRReport As New P013_CrystalReport
-                    Dim txt As CrystalDecisions.CrystalReports.Engine.TextObject = myRReport.ReportDefinition.ReportObjects("CustomerFullName")
+                    Dim txt As CrystalDecisions.CrystalReports.Engine.TextObject = myRReport.ReportDefinition.ReportObjects("CompanyText")
                     txt.Text = LabPrint.CompanyName1
 
                     If LabPrint.取得送貨資訊(CusotmerName, Add1, PName, Add2, Connection, TelFax) Then
@@ -1130,8 +1130,14 @@ Public Class Frm_DeliveryReport2
                         txt = myRReport.ReportDefinition.ReportObjects("Text5")
                         txt.Text = TelFax
                     End If
-                    txt = myRReport.ReportDefinition.ReportObjects("CusotmerName1")
+                    txt = myRReport.ReportDefinition.ReportObjects("CustomerFullName")
                     txt.Text = LabPrint.取得客戶全銜(CusotmerName)
+                    txt = myRReport.ReportDefinition.ReportObjects("AdressLab")
+                    txt.Text = CompanyAddres
+                    txt = myRReport.ReportDefinition.ReportObjects("TelLab")
+                    txt.Text = "Tel:" & CompanyTel
+                    txt = myRReport.ReportDefinition.ReportObjects("FaxLab")
+                    txt.Text = "Fax: " & CompanyFax
                     myRReport.SetDataSource(myDataTable)
                     Me.CrystalReportViewer1.ReportSource = myRReport
                     Me.Cursor = Cursors.Default

@@ -6,6 +6,7 @@ Public Module LabPrint
     Public CompanyName1 As String = ""
     Public CompanyAddres As String = ""
     Public CompanyTel As String = ""
+    Public CompanyFax As String = ""
 
     '資料庫的值轉為字串, DBNull 或 Nothing 為 ""
     Public Function NoNull(ByVal Value As Object) As String

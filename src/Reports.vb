@@ -74,6 +74,6 @@ End Class
 Public Class P013_CrystalReport
     Inherits ReportClass
     Public Sub New()
-        MyBase.New("CompanyText", "FindText", "Text1", "Text2", "Text4", "Text5", "CustomerFullName", "AdressLab", "TelLab", "FaxLab", "CusotmerName1")
+        MyBase.New("CompanyText", "FindText", "Text1", "Text2", "Text4", "Text5", "CustomerFullName", "AdressLab", "TelLab", "FaxLab")
     End Sub
 End Class

@@ -29,6 +29,7 @@ Public Module Fixture
         LabPrint.CompanyName1 = "測試工業"
         LabPrint.CompanyAddres = "台北市測試路1號"
         LabPrint.CompanyTel = "02-1234"
+        LabPrint.CompanyFax = "02-5678"
         LabPrint.SqlServerName = "127.0.0.1," & StandIn.Value
         Using Conn As New OdbcConnection(Odbc)
             Conn.Open()

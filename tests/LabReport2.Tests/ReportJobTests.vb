@@ -77,7 +77,7 @@ Public Class ReportJobTests
               "Insert Into D003_CustomerManagement_Details Values ('客戶A', '分廠', '李四', '台中市2號', '林小姐', '04-777'), ('客戶A', '總廠', '王小明', '新竹市1號', '陳先生', '03-555')")
         Dim s = Run(Sub(f) f.列印標準送貨單("S1"))
         Assert.Equal({"1|S1|產品X|3|10|30", "2|S1|產品Y|1|4|4"}, Cells(s, "ItemNo", "DeliveryNo", "ProductName", "ApplyQuantity", "UnitPrice", "SubTotal"))
-        Assert.Equal({"測試工業", "王小明", "新竹市1號", "陳先生", "03-555", "客戶A股份有限公司", "台北市測試路1號", "Tel:02-1234", "Fax: 02-1234"},
+        Assert.Equal({"測試工業", "王小明", "新竹市1號", "陳先生", "03-555", "客戶A股份有限公司", "台北市測試路1號", "Tel:02-1234", "Fax: 02-5678"},
                      {"CompanyText", "Text1", "Text2", "Text4", "Text5", "CustomerFullName", "AdressLab", "TelLab", "FaxLab"}.Select(Function(n) s.Texts(n)))
     End Sub
 
