@@ -545,6 +545,7 @@ Public Class Frm_DeliveryReport2
                         myDataRow("CusotmerName") = LabPrint.NoNull(MyReader.Item("CusotmerName"))
                         myDataRow("ProductName") = LabPrint.NoNull(MyReader.Item("ProductName"))
                         myDataRow("ApplyQuantity") = Val(LabPrint.NoNull(MyReader.Item("ApplyQuantity")))
+                        myDataRow("Unit") = LabPrint.NoNull(MyReader.Item("Unit"))
                         myDataRow("UnitPrice") = Val(LabPrint.NoNull(MyReader.Item("UnitPrice")))
                         myDataRow("SubTotal") = Val(LabPrint.NoNull(MyReader.Item("SubTotal")))
                         myDataTable.Rows.Add(myDataRow)
@@ -583,6 +584,7 @@ Public Class Frm_DeliveryReport2
                         myDataRow("CusotmerName") = LabPrint.NoNull(myReader.Item("CusotmerName"))
                         myDataRow("ProductName") = LabPrint.NoNull(myReader.Item("ProductName"))
                         myDataRow("ApplyQuantity") = Val(LabPrint.NoNull(myReader.Item("ApplyQuantity")))
+                        myDataRow("Unit") = LabPrint.NoNull(myReader.Item("Unit"))
                         myDataRow("UnitPrice") = Val(LabPrint.NoNull(myReader.Item("UnitPrice")))
                         myDataRow("SubTotal") = Val(LabPrint.NoNull(myReader.Item("SubTotal")))
 
@@ -1043,6 +1045,7 @@ Public Class Frm_DeliveryReport2
 
                         myDataRow("ProductName") = LabPrint.NoNull(MyReader.Item("ProductName"))
                         myDataRow("ApplyQuantity") = Val(LabPrint.NoNull(MyReader.Item("ApplyQuantity")))
+                        myDataRow("Unit") = LabPrint.NoNull(MyReader.Item("Unit"))
                         myDataRow("UnitPrice") = Val(LabPrint.NoNull(MyReader.Item("UnitPrice")))
                         myDataRow("SubTotal") = Val(LabPrint.NoNull(MyReader.Item("SubTotal")))
 
@@ -1109,6 +1112,7 @@ Public Class Frm_DeliveryReport2
 
                         myDataRow("ProductName") = LabPrint.NoNull(myReader.Item("ProductName"))
                         myDataRow("ApplyQuantity") = Val(LabPrint.NoNull(myReader.Item("ApplyQuantity")))
+                        myDataRow("Unit") = LabPrint.NoNull(myReader.Item("Unit"))
                         myDataRow("UnitPrice") = Val(LabPrint.NoNull(myReader.Item("UnitPrice")))
                         myDataRow("SubTotal") = Val(LabPrint.NoNull(myReader.Item("SubTotal")))
 
