@@ -34,7 +34,6 @@ Public Class Frm_DeliveryReport2
         Dim Ts As Integer = 0
         Dim SearchS As String = ""
         Me.Cursor = Cursors.WaitCursor
-        MsgBox("1")
         '建立DataTable來存放datagrid的內容
         Dim myDataTable As New DataTable("採購日報表")
 
@@ -61,7 +60,6 @@ Public Class Frm_DeliveryReport2
         Else
             SearchS = ""
         End If
-        MsgBox("2")
         mys = "Select D010_PurchaseManagement_Main.PurchaseNo AS  PurchaseNo1," & _
         "  (Quantity-InventoryQuantity) AS NotInventoryQuantity, " & _
         "D010_PurchaseManagement_Main.*,D010_PurchaseManagement_Details.* " & _
@@ -69,7 +67,6 @@ Public Class Frm_DeliveryReport2
              " Where ( CreateDate >= " & D1 & " And " & " CreateDate <= " & d2 & ") And " + SearchS & "(D010_PurchaseManagement_Main.PurchaseNo=D010_PurchaseManagement_Details.PurchaseNo ) Order By D010_PurchaseManagement_Details.MaterialNo"
         Try
             '1 資料庫連結字串。亦可參考其他資料庫連結字串(Connection String)範例。
-            MsgBox("3")
             If SqlVerFlag Then
                 Using MyConn As New OdbcConnection(LabPrint.PwsSourceString)
                     MyConn.Open()
@@ -154,7 +151,6 @@ Public Class Frm_DeliveryReport2
                 End Using
 
             End If
-            MsgBox("4")
             Me.Cursor = Cursors.Default
         Catch ex As Exception
             Me.Cursor = Cursors.Default

@@ -22,7 +22,7 @@ Public Class ReportJobTests
         Assert.Equal({"1|M01|螺絲|M4|10|個|2.5|25", "2|M02|螺帽|M3|5|個|1|5"}, Cells(s, "ItemNo", "MaterialNo", "MaterialName", "Specification", "Quantity", "Unit", "UnitPrice", "SubTotal"))
         Assert.Equal("測試工業", s.Texts("CompanyText"))
         Assert.Equal("'2024/01/01' ~ '2024/12/31' 廠商: 大同", s.Texts("FindText"))
-        Assert.Equal({"1", "2", "3", "4"}, s.Messages)
+        Assert.Empty(s.Messages)
     End Sub
 
     <Fact>
