@@ -443,31 +443,31 @@ Public Class Frm_DeliveryReport2
             strBuilder.UserID = "YOUR_DB_USER"
             strBuilder.Password = "YOUR_DB_PASSWORD"
 
-            Dim Myconn As System.Data.SqlClient.SqlConnection
-            Myconn = New System.Data.SqlClient.SqlConnection(strBuilder.ConnectionString)
-            Myconn.Open() ' 開啟資料庫連線
+            Using Myconn As New System.Data.SqlClient.SqlConnection(strBuilder.ConnectionString)
+                Myconn.Open() ' 開啟資料庫連線
 
-            ' 使用DataAdapter連結資料庫和DataSet（資料集）
-            Dim myDataAdapter = New System.Data.SqlClient.SqlDataAdapter(SQLcmd, Myconn)
+                ' 使用DataAdapter連結資料庫和DataSet（資料集）
+                Dim myDataAdapter = New System.Data.SqlClient.SqlDataAdapter(SQLcmd, Myconn)
 
-            Dim myDataSet As New DataSet
+                Dim myDataSet As New DataSet
 
-            '把DataTable加入DataSet裡面
-            myDataAdapter.Fill(myDataSet, TableName)
+                '把DataTable加入DataSet裡面
+                myDataAdapter.Fill(myDataSet, TableName)
 
-            Dim rpt As New P001_CrystalReport
+                Dim rpt As New P001_CrystalReport
 
-            rpt.SetDataSource(myDataSet)
-            CrystalReportViewer1.ReportSource = rpt
+                rpt.SetDataSource(myDataSet)
+                CrystalReportViewer1.ReportSource = rpt
 
 
-            ShowDialog()
+                ShowDialog()
 
-            Myconn.Close() '關閉連接庫
-            myDataAdapter.Dispose() '釋放對象
+                Myconn.Close() '關閉連接庫
+                myDataAdapter.Dispose() '釋放對象
 
-            '傳回一個已建立索引的資料視圖
-            Return myDataSet.Tables(TableName).DefaultView
+                '傳回一個已建立索引的資料視圖
+                Return myDataSet.Tables(TableName).DefaultView
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "例外資訊")
             Return Nothing
