@@ -112,9 +112,9 @@ Public Class ReportJobTests
 
     <Fact>
     Public Sub 應付明細表1_shows_one_joined_row_per_detail_line()
-        Given(進貨, 進貨明細)
+        Given(進貨, 進貨明細, "Insert Into D011_PurchaseControl_Details (PurchaseControlNo, ItemNo, MaterialNo, MaterialName, Quantity) Values ('R3', 2, 'M09', '樣品', 1)")
         Dim s = Run(Sub(f) f.列印應付明細表1("2024/01", "2024/12", "大同"))
-        Assert.Equal({"R1|大同|105|M01|螺絲|10|2.5|25", "R1|大同|105|M02|螺帽|10|7.5|75", "R3|大同|7|M04|銅線|1|7|7"},
+        Assert.Equal({"R1|大同|105|M01|螺絲|10|2.5|25", "R1|大同|105|M02|螺帽|10|7.5|75", "R3|大同|7|M04|銅線|1|7|7", "R3|大同|7|M09|樣品|1|0|0"},
                      Cells(s, "PurchaseControlNo", "FactoryName", "SumPayable", "MaterialNo", "MaterialName", "Quantity", "UnitPrice", "SubTotal").OrderBy(Function(c) c))
         Assert.Equal("測試工業", s.Texts("CompanyText"))
         Assert.Equal("月份: 2024/01 ~ 2024/12", s.Texts("FindText"))
