@@ -24,13 +24,7 @@ Public Class Frm_DeliveryReport2
     End Function
 
     Public Sub 顯示採購日報表(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String = ""
-        Dim mys1 As String = ""
-        Dim mys2 As String
-        Dim mys3 As String = ""
-        Dim mys0 As String
-        Dim mys20 As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String = ""
         Me.Cursor = Cursors.WaitCursor
@@ -75,10 +69,8 @@ Public Class Frm_DeliveryReport2
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader
 
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("MaterialNo") = LabPrint.NoNull(MyReader.Item("MaterialNo"))
@@ -120,10 +112,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("MaterialNo") = LabPrint.NoNull(myReader.Item("MaterialNo"))
@@ -160,13 +150,7 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印採購未交明細表(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String = ""
-        Dim mys1 As String = ""
-        Dim mys2 As String
-        Dim mys3 As String = ""
-        Dim mys0 As String
-        Dim mys20 As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String = ""
         Me.Cursor = Cursors.WaitCursor
@@ -213,10 +197,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("MaterialNo") = LabPrint.NoNull(MyReader.Item("MaterialNo"))
@@ -258,10 +240,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("MaterialNo") = LabPrint.NoNull(myReader.Item("MaterialNo"))
@@ -299,13 +279,7 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印進貨明細表(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String = ""
-        Dim mys1 As String = ""
-        Dim mys2 As String
-        Dim mys3 As String = ""
-        Dim mys0 As String
-        Dim mys20 As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String
         Me.Cursor = Cursors.WaitCursor
@@ -356,10 +330,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("PurchaseControlNo1") = LabPrint.NoNull(MyReader.Item("PurchaseControlNo1"))
@@ -396,10 +368,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("PurchaseControlNo1") = LabPrint.NoNull(myReader.Item("PurchaseControlNo1"))
@@ -478,13 +448,7 @@ Public Class Frm_DeliveryReport2
 
     End Sub
     Public Sub 列印銷貨明細表(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String = ""
-        Dim mys1 As String = ""
-        Dim mys2 As String
-        Dim mys3 As String = ""
-        Dim mys0 As String
-        Dim mys20 As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String
         Me.Cursor = Cursors.WaitCursor
@@ -530,10 +494,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("DeliveryNo") = LabPrint.NoNull(MyReader.Item("DeliveryNo1"))
@@ -569,10 +531,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("DeliveryNo") = LabPrint.NoNull(myReader.Item("DeliveryNo1"))
@@ -609,7 +569,6 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印產品出入庫報表(ByVal D1 As String, ByVal d2 As String, ByVal StockType As String, ByVal P1 As String, ByVal P2 As String, ByVal FunctionA As Integer)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String
         Dim Ts As Integer = 0
         Dim SerachCondition As String = ""
@@ -690,10 +649,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
 
@@ -736,10 +693,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("StockType") = LabPrint.NoNull(myReader.Item("StockType"))
@@ -780,10 +735,7 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印產品庫存餘額表(ByVal CustomerName As String, ByVal PNo1 As String, ByVal PNo2 As String, ByVal SortString As String, ByVal IncZo As Boolean, ByVal FunctionA As Integer)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String
-        Dim mys1 As String = ""
-        Dim Ts As Integer = 0
         Dim SerachCondition2 As String = ""
         Dim SerachCondition1 As String = ""
         Dim SortCondition As String = ""
@@ -872,11 +824,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
-                        Ts = Ts + 1
                         myDataRow("ProductNo") = LabPrint.NoNull(MyReader.Item("ProductNo"))
                         myDataRow("ProductType") = LabPrint.NoNull(MyReader.Item("ProductType"))
                         myDataRow("ProductName") = LabPrint.NoNull(MyReader.Item("ProductName"))
@@ -914,11 +863,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
-                        Ts = Ts + 1
                         myDataRow("ProductNo") = LabPrint.NoNull(myReader.Item("ProductNo"))
                         myDataRow("ProductType") = LabPrint.NoNull(myReader.Item("ProductType"))
                         myDataRow("ProductName") = LabPrint.NoNull(myReader.Item("ProductName"))
@@ -958,15 +904,8 @@ Public Class Frm_DeliveryReport2
     End Sub
     Public Sub 列印標準送貨單(ByVal MYID As String)
 
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String
-        Dim mys1 As String = ""
-        Dim mys2 As String = ""
         Dim CusotmerName As String = ""
-        Dim CusotmerNo As String = ""
-        Dim tsA As String = ""
-        Dim ApplyQuantity1 As String = ""
-        Dim btext As String = ""
         Dim Ts As Integer = 0
         Dim SerachCondition As String
         Dim Add1 As String = ""
@@ -1003,7 +942,6 @@ Public Class Frm_DeliveryReport2
         myDataTable.Columns.Add("SubTotal", Type.GetType("System.Double"))
 
 
-        Dim CustomerNo1 As String = ""
 
         SerachCondition = " AND " & "D013_ProducesGoodsManagement_Main.DeliveryNo " & "='" & SqlQuote(MYID) & "' "
 
@@ -1023,14 +961,12 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
 
                         Add1 = LabPrint.NoNull(MyReader.Item("DeliveryPlace"))
                         CusotmerName = LabPrint.NoNull(MyReader.Item("CusotmerName"))
 
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ts") = Ts
                         myDataRow("ItemNo") = LabPrint.NoNull(MyReader.Item("ItemNo"))
@@ -1091,13 +1027,11 @@ Public Class Frm_DeliveryReport2
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
 
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         Add1 = LabPrint.NoNull(myReader.Item("DeliveryPlace"))
                         CusotmerName = LabPrint.NoNull(myReader.Item("CusotmerName"))
 
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ts") = Ts
                         myDataRow("ItemNo") = Ts
@@ -1159,7 +1093,6 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印物料出入庫報表(ByVal D1 As String, ByVal d2 As String, ByVal StockType As String, ByVal P1 As String, ByVal P2 As String, ByVal FunctionA As Integer)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String
         Dim Ts As Integer = 0
         Dim SerachCondition As String = ""
@@ -1240,10 +1173,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemTs") = Ts
                         myDataRow("StockType") = LabPrint.NoNull(MyReader.Item("StockType"))
@@ -1285,10 +1216,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemTs") = Ts
                         myDataRow("StockType") = LabPrint.NoNull(myReader.Item("StockType"))
@@ -1329,9 +1258,7 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印物料庫存餘額表(ByVal CustomerName As String, ByVal PNo1 As String, ByVal PNo2 As String, ByVal SortString As String, ByVal IncZo As Boolean, ByVal FunctionA As Integer)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String
-        Dim Ts As Integer = 0
         Dim SerachCondition As String = ""
         Dim SerachCondition1 As String = ""
         Dim SerachCondition3 As String = ""
@@ -1415,12 +1342,9 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
 
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
-                        Ts = Ts + 1
                         myDataRow("MaterialNo") = LabPrint.NoNull(MyReader.Item("MaterialNo"))
                         myDataRow("MaterialType") = LabPrint.NoNull(MyReader.Item("MaterialType"))
                         myDataRow("MaterialName") = LabPrint.NoNull(MyReader.Item("MaterialName"))
@@ -1460,11 +1384,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
-                        Ts = Ts + 1
                         myDataRow("MaterialNo") = LabPrint.NoNull(myReader.Item("MaterialNo"))
                         myDataRow("MaterialType") = LabPrint.NoNull(myReader.Item("MaterialType"))
                         myDataRow("MaterialName") = LabPrint.NoNull(myReader.Item("MaterialName"))
@@ -1503,13 +1424,8 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印應付明細表(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String = ""
         Dim mys1 As String = ""
-        Dim mys2 As String = ""
-        Dim mys3 As String = ""
-        Dim mys0 As String = ""
-        Dim mys20 As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String
         Me.Cursor = Cursors.WaitCursor
@@ -1563,11 +1479,9 @@ Public Class Frm_DeliveryReport2
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
 
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
 
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("PurchaseControlNo1") = LabPrint.NoNull(MyReader.Item("PurchaseControlNo"))
@@ -1589,10 +1503,8 @@ Public Class Frm_DeliveryReport2
                             Dim MyReader1 As OdbcDataReader = MyCommand1.ExecuteReader                       '資料指標
 
                             Dim myDataRow1 As DataRow
-                            Dim myNewRow1 As DataRow
                             Do While MyReader1.Read()
                                 myDataRow1 = myDataTable.NewRow()
-                                myNewRow1 = myDataTable.NewRow
                                 Ts = Ts + 1
                                 myDataRow1("ItemNo") = Ts
                                 myDataRow1("PurchaseControlNo1") = ""
@@ -1637,10 +1549,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("PurchaseControlNo1") = LabPrint.NoNull(myReader.Item("PurchaseControlNo"))
@@ -1663,10 +1573,8 @@ Public Class Frm_DeliveryReport2
                             Dim MyReader1 As OleDbDataReader = MyCommand1.ExecuteReader                       '資料指標
 
                             Dim myDataRow1 As DataRow
-                            Dim myNewRow1 As DataRow
                             Do While MyReader1.Read()
                                 myDataRow1 = myDataTable.NewRow()
-                                myNewRow1 = myDataTable.NewRow
                                 Ts = Ts + 1
                                 myDataRow1("ItemNo") = Ts
                                 myDataRow1("PurchaseControlNo1") = ""
@@ -1708,13 +1616,7 @@ Public Class Frm_DeliveryReport2
         End Try
     End Sub
     Public Sub 列印應付明細表1(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
-        Dim MyReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
         Dim mys As String = ""
-        Dim mys1 As String = ""
-        Dim mys2 As String
-        Dim mys3 As String = ""
-        Dim mys0 As String
-        Dim mys20 As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String
         Me.Cursor = Cursors.WaitCursor
@@ -1767,10 +1669,8 @@ Public Class Frm_DeliveryReport2
                     MyCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim MyReader As OdbcDataReader = MyCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While MyReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("PurchaseControlNo") = LabPrint.NoNull(MyReader.Item("PurchaseControlNo1"))
@@ -1814,10 +1714,8 @@ Public Class Frm_DeliveryReport2
                     myCommand.ExecuteNonQuery()                                                     '執行命令(查詢)
                     Dim myReader As OleDbDataReader = myCommand.ExecuteReader                       '資料指標
                     Dim myDataRow As DataRow
-                    Dim myNewRow As DataRow
                     Do While myReader.Read()
                         myDataRow = myDataTable.NewRow()
-                        myNewRow = myDataTable.NewRow
                         Ts = Ts + 1
                         myDataRow("ItemNo") = Ts
                         myDataRow("PurchaseControlNo") = LabPrint.NoNull(myReader.Item("PurchaseControlNo1"))
