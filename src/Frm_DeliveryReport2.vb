@@ -1,12 +1,6 @@
-Imports Microsoft.VisualBasic.CompilerServices
-Imports System.Data.OleDb.OleDbConnectionStringBuilder
 Imports System.Data.OleDb
-Imports System.Data.OleDb.OleDbConnection
-Imports System.Data.OleDb.OleDbCommand
-Imports System.Data.OleDb.OleDbDataReader
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports LabReport2.LabPrint
-Imports System.Drawing.Printing
 
 Public Class Frm_DeliveryReport2
 
