@@ -441,7 +441,7 @@ Public Class Frm_DeliveryReport2
     Private Sub P001_CrystalReport1_InitReport(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     End Sub
-    Public Sub 列印銷貨明細表(ByVal D1 As String, ByVal d2 As String, ByVal FactoryName As String)
+    Public Sub 列印銷貨明細表(ByVal D1 As String, ByVal d2 As String, ByVal CustomerName As String)
         Dim mys As String = ""
         Dim Ts As Integer = 0
         Dim SearchS As String
@@ -468,8 +468,8 @@ Public Class Frm_DeliveryReport2
         myDataTable.Columns.Add("Unit", Type.GetType("System.String"))
         myDataTable.Columns.Add("UnitPrice", Type.GetType("System.Double"))
         myDataTable.Columns.Add("SubTotal", Type.GetType("System.Double"))
-        If FactoryName <> "" Then
-            SearchS = " AND ( CusotmerName ='" & SqlQuote(FactoryName) & "' )"
+        If CustomerName <> "" Then
+            SearchS = " AND ( CusotmerName ='" & SqlQuote(CustomerName) & "' )"
         Else
             SearchS = ""
         End If
@@ -507,7 +507,7 @@ Public Class Frm_DeliveryReport2
                     txt.Text = LabPrint.CompanyName1
 
                     txt = myRReport.ReportDefinition.ReportObjects("FindText")
-                    txt.Text = D1 + " ~ " + d2 + "客戶: " + FactoryName
+                    txt.Text = D1 + " ~ " + d2 + "客戶: " + CustomerName
                     myRReport.SetDataSource(myDataTable)
                     Me.CrystalReportViewer1.ReportSource = myRReport
                     Me.Cursor = Cursors.Default
@@ -545,7 +545,7 @@ Public Class Frm_DeliveryReport2
                     txt.Text = LabPrint.CompanyName1
 
                     txt = myRReport.ReportDefinition.ReportObjects("FindText")
-                    txt.Text = D1 + " ~ " + d2 + "客戶: " + FactoryName
+                    txt.Text = D1 + " ~ " + d2 + "客戶: " + CustomerName
                     myRReport.SetDataSource(myDataTable)
                     Me.CrystalReportViewer1.ReportSource = myRReport
                     Me.Cursor = Cursors.Default
