@@ -1,5 +1,4 @@
 Imports System.Data.OleDb
-Imports System.Data.Odbc
 Imports LabReport2.LabPrint
 
 Public Class Frm_DeliveryReport2
